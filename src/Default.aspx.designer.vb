@@ -29,7 +29,7 @@ Partial Public Class _Default
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtEmail As Global.System.Web.UI.HtmlControls.HtmlInputGenericControl
+    Protected WithEvents txtEmail As Global.System.Web.UI.HtmlControls.HtmlInputText
 
     '''<summary>
     '''txtNumber control.
