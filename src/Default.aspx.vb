@@ -14,23 +14,23 @@ Public Class _Default
         Using Mail As MailMessage = New MailMessage("no-reply@company.example", "enquiries@company.example")
 
             Mail.Subject = "NEW ENQUIRY FROM WEBSITE"
-            Dim SB As String = "<table style='font-family: Century Gothic; font-size: 12pt' cellpadding='0' cellspacing='5' border='0'>"
+            Dim Body As String = "<table style='font-family: Century Gothic; font-size: 12pt' cellpadding='0' cellspacing='5' border='0'>"
             ' Values are HTML-encoded because the body is HTML, so any markup a visitor types appears
             ' as text.
-            SB &= "<tr><td style='color: #000000; min-width: 200px'><b>&nbsp; Name: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtName.Value) & Chr(12) & "</td></tr>"
-            SB &= "<tr><td style='color: #000000'><b>&nbsp; Email Address: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtEmail.Value) & Chr(12) & "</td></tr>"
-            SB &= "<tr><td style='color: #000000'><b>&nbsp; Contact Number: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtNumber.Value) & Chr(12) & "</td></tr>"
-            SB &= "<tr><td style='color: #000000'><b>&nbsp; Message: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtMessage.Value) & Chr(12) & "</td></tr>"
-            SB &= Chr(12)
+            Body &= "<tr><td style='color: #000000; min-width: 200px'><b>&nbsp; Name: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtName.Value) & Chr(12) & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Email Address: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtEmail.Value) & Chr(12) & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Contact Number: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtNumber.Value) & Chr(12) & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Message: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtMessage.Value) & Chr(12) & "</td></tr>"
+            Body &= Chr(12)
 
-            SB &= "</table>"
-            Mail.Body = SB
+            Body &= "</table>"
+            Mail.Body = Body
             ' Without this, mail clients would show the table tags as plain text.
             Mail.IsBodyHtml = True
-            Using ED As SmtpClient = New SmtpClient
-                ED.Host = "localhost"
+            Using Smtp As SmtpClient = New SmtpClient
+                Smtp.Host = "localhost"
                 ' A failed send throws here, so the redirect below never runs.
-                ED.Send(Mail)
+                Smtp.Send(Mail)
             End Using
         End Using
 
