@@ -17,11 +17,11 @@ Public Class _Default
             Dim Body As String = "<table style='font-family: Century Gothic; font-size: 12pt' cellpadding='0' cellspacing='5' border='0'>"
             ' Values are HTML-encoded because the body is HTML, so any markup a visitor types appears
             ' as text.
-            Body &= "<tr><td style='color: #000000; min-width: 200px'><b>&nbsp; Name: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtName.Value) & Chr(12) & "</td></tr>"
-            Body &= "<tr><td style='color: #000000'><b>&nbsp; Email Address: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtEmail.Value) & Chr(12) & "</td></tr>"
-            Body &= "<tr><td style='color: #000000'><b>&nbsp; Contact Number: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtNumber.Value) & Chr(12) & "</td></tr>"
-            Body &= "<tr><td style='color: #000000'><b>&nbsp; Message: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtMessage.Value) & Chr(12) & "</td></tr>"
-            Body &= Chr(12)
+            Body &= "<tr><td style='color: #000000; min-width: 200px'><b>&nbsp; Name: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtName.Value) & vbFormFeed & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Email Address: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtEmail.Value) & vbFormFeed & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Contact Number: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtNumber.Value) & vbFormFeed & "</td></tr>"
+            Body &= "<tr><td style='color: #000000'><b>&nbsp; Message: </b></td><td style='color: #4897fe'>" & Server.HtmlEncode(txtMessage.Value) & vbFormFeed & "</td></tr>"
+            Body &= vbFormFeed
 
             Body &= "</table>"
             Mail.Body = Body
