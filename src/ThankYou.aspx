@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="Thankyou.aspx.vb" Inherits="DalreDex.ThankYou" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="ThankYou.aspx.vb" Inherits="DalreDex.ThankYou" %>
 <!DOCTYPE html>
 <html>
 <head>
